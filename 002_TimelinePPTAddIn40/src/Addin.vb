@@ -127,12 +127,12 @@ L0:
                             shp.Tags.Add(FOCUSEFFECT, obj.GetFocusEffect)
                             shp.Tags.Delete(STEPMODE)
                             shp.Tags.Add(STEPMODE, obj.GetStepMode)
+                            ' Each timeline chart grows by 0.07 here. The open handler takes 0.07
+                            ' back from each timeline chart, so the two amounts must stay equal or
+                            ' charts drift in height over each save and reopen.
+                            shp.Height = shp.Height + 0.07
                         End If
                     End If
-                    ' Every OLE control shape, not only timeline charts, grows by 0.07 here. The
-                    ' open handler takes 0.07 back from each timeline chart, so the two amounts
-                    ' must stay equal or charts drift in height over each save and reopen.
-                    shp.Height = shp.Height + 0.07
                 End If
             Next 'shape
         Next 'slide
@@ -348,7 +348,7 @@ L0:
                             obj.OpenDocument()
                             obj.SetParentWnd(hWnd)
                         Else
-                            obj.Focus(hWnd)
+                            obj.SetFocus(hWnd)
                             ' Stops at the first broken or missing chart, so later charts on the
                             ' same slide are not opened.
                             Exit Sub

@@ -37,6 +37,9 @@ Friend Class SelectChartDlg
 	End Sub
 	
 	Private Sub InsertButton_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles InsertButton.Click
-		
+		m_ReturnVal = MsgBoxResult.Ok
+		' True means the flag chart was chosen.
+		m_LoadFlagChart = rdoFlagChart.Checked
+		Me.Hide()
 	End Sub
 End Class

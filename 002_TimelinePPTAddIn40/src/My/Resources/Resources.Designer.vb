@@ -55,7 +55,7 @@ Namespace My.Resources
         End Property
 
         '''<summary>
-        '''  Looks up a localized string similar to Document Window.
+        '''  Looks up a localized string similar to DocumentWindow.
         '''</summary>
         Friend ReadOnly Property DocumentWindow() As String
             Get
