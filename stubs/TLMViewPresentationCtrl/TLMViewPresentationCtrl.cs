@@ -34,6 +34,7 @@ namespace TLMViewPresentationCtrl
         }
 
         private string _file = string.Empty;
+        private List<Chart> _charts = new List<Chart>();
         private int _chartId;
         private string _drawMode = "BOOKMARK";
         private string _focusEffect = string.Empty;
@@ -45,31 +46,40 @@ namespace TLMViewPresentationCtrl
         private int _staticImage;
         private Chart _openChart;
 
-        /// <summary>The version in the file's first line, or null where it has none.</summary>
-        private static int? ReadVersion(string file)
+        /// <summary>The lines of a file, none where it can't be read.</summary>
+        private static string[] ReadLines(string file)
         {
             try
             {
-                using (var reader = new StreamReader(file))
-                {
-                    string[] first = (reader.ReadLine() ?? string.Empty).Split(' ');
-                    int version;
-                    return first.Length == 2 && first[0] == "TLM" && int.TryParse(first[1], out version) ? version : (int?)null;
-                }
+                return File.ReadAllLines(file);
             }
             catch (Exception)
             {
                 // A file that can't be read is no timeline file.
-                return null;
+                return new string[0];
             }
         }
 
-        /// <summary>The charts of a timeline file, none where it can't be read.</summary>
+        /// <summary>The version in the first line, or null where it is not "TLM version".</summary>
+        private static int? Version(string[] lines)
+        {
+            string[] first = lines.Length > 0 ? lines[0].Split(' ') : new string[0];
+            int version;
+            return first.Length == 2 && first[0] == "TLM" && int.TryParse(first[1], out version) ? version : (int?)null;
+        }
+
+        private static int? ReadVersion(string file)
+        {
+            return Version(ReadLines(file));
+        }
+
+        /// <summary>The charts of a timeline file, none where it is none.</summary>
         private static List<Chart> ReadCharts(string file)
         {
             var charts = new List<Chart>();
-            if (ReadVersion(file) == null) return charts;
-            foreach (string line in File.ReadLines(file))
+            string[] lines = ReadLines(file);
+            if (Version(lines) == null) return charts;
+            foreach (string line in lines)
             {
                 string[] fields = line.Split('\t');
                 int id;
@@ -91,7 +101,12 @@ namespace TLMViewPresentationCtrl
             }
         }
 
-        public void SetCurrentTLMFile(string strTLMFileName) { _file = strTLMFileName; }
+        /// <summary>Makes the file current and reads its charts.</summary>
+        public void SetCurrentTLMFile(string strTLMFileName)
+        {
+            _file = strTLMFileName;
+            _charts = ReadCharts(strTLMFileName);
+        }
 
         public sbyte TestTLMFile(string strTLMFileName) { return ReadVersion(strTLMFileName) != null ? True : False; }
 
@@ -104,13 +119,13 @@ namespace TLMViewPresentationCtrl
             return string.Format("The file {0} was saved by a newer version of the timeline program ({1}) than this control reads ({2}).", strTLMFileName, version, ControlVersion);
         }
 
-        public int GetNumberBookmarks() { return ReadCharts(_file).Count; }
+        public int GetNumberBookmarks() { return _charts.Count; }
 
-        public string GetBookmarkName(int bookmarkIndex) { return ReadCharts(_file)[bookmarkIndex].Name; }
+        public string GetBookmarkName(int bookmarkIndex) { return _charts[bookmarkIndex].Name; }
 
-        public int GetChartID(int nBookmarkIndex) { return ReadCharts(_file)[nBookmarkIndex].Id; }
+        public int GetChartID(int nBookmarkIndex) { return _charts[nBookmarkIndex].Id; }
 
-        public sbyte IsBookmarkInPlayList(int nBookmarkIndex) { return ReadCharts(_file)[nBookmarkIndex].InPlayList ? True : False; }
+        public sbyte IsBookmarkInPlayList(int nBookmarkIndex) { return _charts[nBookmarkIndex].InPlayList ? True : False; }
 
         public sbyte TestChart(string strTLMFileName, int nChartId)
         {
@@ -149,8 +164,8 @@ namespace TLMViewPresentationCtrl
 
         public void DrawStaticImage(int nDrawImage) { _staticImage = nDrawImage; }
 
-        /// <summary>Reads the current chart of the current file, to be shown.</summary>
-        public void OpenDocument() { _openChart = ReadCharts(_file).Find(chart => chart.Id == _chartId); }
+        /// <summary>Opens the current chart of the current file, to be shown.</summary>
+        public void OpenDocument() { _openChart = _charts.Find(chart => chart.Id == _chartId); }
 
         public void CloseDocument() { _openChart = null; }
 

@@ -22,21 +22,19 @@
 #define ERROR_INVALID_PARAMETER 87
 #define ERROR_ALREADY_EXISTS 183
 
-/* Writes the folder of HKEY_USERS into users and the link for the key name into link. */
-static void users_paths(const char *name, char *users, char *link)
+/* Writes the machine's store into store, its Users folder into users and the link for the key
+ * name into link. */
+static void users_paths(const char *name, char *store, char *users, char *link)
 {
-    const char *store = getenv("MONO_REGISTRY_PATH");
+    const char *path = getenv("MONO_REGISTRY_PATH");
     size_t n;
 
-    if (store == NULL || *store == '\0')
-        store = "/etc/mono/registry";
+    snprintf(store, PATH_MAX, "%s", path != NULL && *path != '\0' ? path : "/etc/mono/registry");
     snprintf(users, PATH_MAX, "%s/Users", store);
     n = (size_t)snprintf(link, PATH_MAX, "%s/", users);
     for (; *name != '\0' && n + 1 < PATH_MAX; name++)
         link[n++] = (char)tolower((unsigned char)*name);
     link[n] = '\0';
-    mkdir(store, 0755);
-    mkdir(users, 0755);
 }
 
 static int error_of(int err)
@@ -50,7 +48,7 @@ static int error_of(int err)
 
 int RegLoadKey(unsigned int hKey, const char *subKey, const char *file)
 {
-    char users[PATH_MAX], link[PATH_MAX], path[PATH_MAX], hive[PATH_MAX];
+    char store[PATH_MAX], users[PATH_MAX], link[PATH_MAX], path[PATH_MAX], hive[PATH_MAX];
     struct stat st;
     char *c;
 
@@ -64,18 +62,20 @@ int RegLoadKey(unsigned int hKey, const char *subKey, const char *file)
         return error_of(errno);
     if (stat(hive, &st) != 0 || !S_ISDIR(st.st_mode))
         return ERROR_FILE_NOT_FOUND;
-    users_paths(subKey, users, link);
+    users_paths(subKey, store, users, link);
+    mkdir(store, 0755);
+    mkdir(users, 0755);
     return symlink(hive, link) == 0 ? ERROR_SUCCESS : error_of(errno);
 }
 
 int RegUnLoadKey(unsigned int hKey, const char *subKey)
 {
-    char users[PATH_MAX], link[PATH_MAX];
+    char store[PATH_MAX], users[PATH_MAX], link[PATH_MAX];
     struct stat st;
 
     if (hKey != HKEY_USERS || subKey == NULL)
         return ERROR_INVALID_PARAMETER;
-    users_paths(subKey, users, link);
+    users_paths(subKey, store, users, link);
     if (lstat(link, &st) != 0 || !S_ISLNK(st.st_mode))
         return ERROR_FILE_NOT_FOUND;
     return unlink(link) == 0 ? ERROR_SUCCESS : error_of(errno);
