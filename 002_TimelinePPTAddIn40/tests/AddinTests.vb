@@ -168,14 +168,16 @@ Public Class AddinTests
     Public Sub OpenReconnectsEachChartToItsFile()
         Dim file As String = CaseFile()
         _host.Execute("new")
-        AddChart(Pres.Slides(1), file, 2)
+        AddChart(Pres.Slides(1), file, 2).OLEFormat.Object.SetFocusEffect("Glow")
         AddChart(Pres.Slides(1), file, 3, "BOOKMARK")
 
         Dim charts As List(Of Object) = Reopen()
 
-        Assert.Equal("chart 2 PLAYLIST of '" & file & "' focus '' step '' broken False missing False static image 0 parent 0 focus window 0 closed", charts(0).ToString())
+        Assert.Equal("chart 2 PLAYLIST of '" & file & "' focus 'Glow' step '' broken False missing False static image 0 parent 0 focus window 0 closed", charts(0).ToString())
         Assert.StartsWith("chart 3 BOOKMARK of '" & file & "'", charts(1).ToString())
         Assert.Equal(500.0F, Pres.Slides(1).Shapes(1).Height)
+        _host.Execute("save " & Path.Combine(_folder, "again.xml"))
+        Assert.Equal("Glow", Pres.Slides(1).Shapes(1).Tags.Item("FOCUSEFFECT"))
     End Sub
 
     <Fact>

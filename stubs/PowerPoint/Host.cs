@@ -18,6 +18,7 @@ using NetOffice.PowerPointApi;
 using NetOffice.PowerPointApi.Enums;
 using NetOffice.PowerPointApi.Tools;
 using NetOffice.Tools;
+using TLMVIEWPRESENTATIONLib;
 
 namespace PowerPoint
 {
@@ -136,6 +137,16 @@ namespace PowerPoint
             return value.ToString(CultureInfo.InvariantCulture);
         }
 
+        /// <summary>The shape's timeline control, null where it holds none.</summary>
+        private static _DTLMViewPresentation TimelineControl(Shape shape)
+        {
+            return shape.OLEFormat == null ? null : shape.OLEFormat.Object as _DTLMViewPresentation;
+        }
+
+        /// <summary>
+        /// Saves the presentation as XML: each shape with its tags, and each timeline control with its
+        /// own state, its focus effect and step mode, as PowerPoint keeps an embedded control's state.
+        /// </summary>
         private void Save(string file)
         {
             Presentation pres = Application.ActivePresentation;
@@ -150,11 +161,13 @@ namespace PowerPoint
                     new XAttribute("height", Number(shape.Height)),
                     new XAttribute("visible", shape.Visible),
                     new XAttribute("text", shape.TextFrame.TextRange.Text ?? string.Empty),
+                    TimelineControl(shape) == null ? null : new[] { new XAttribute("focusEffect", TimelineControl(shape).GetFocusEffect()), new XAttribute("stepMode", TimelineControl(shape).GetStepMode()) },
                     Enumerable.Range(1, shape.Tags.Count).Select(i => new XElement("tag", new XAttribute("name", shape.Tags.Name(i)), new XAttribute("value", shape.Tags.Value(i))))))))).Save(file);
             pres.Path = Path.GetDirectoryName(Path.GetFullPath(file));
             _out.WriteLine("saved {0}", file);
         }
 
+        /// <summary>Opens a saved presentation, handing each timeline control its saved state.</summary>
         private void Open(string file)
         {
             XElement saved = XElement.Load(file);
@@ -178,6 +191,12 @@ namespace PowerPoint
                     foreach (XElement tag in element.Elements("tag"))
                     {
                         shape.Tags.Add((string)tag.Attribute("name"), (string)tag.Attribute("value"));
+                    }
+                    _DTLMViewPresentation control = TimelineControl(shape);
+                    if (control != null && element.Attribute("focusEffect") != null)
+                    {
+                        control.SetFocusEffect((string)element.Attribute("focusEffect"));
+                        control.SetStepMode((string)element.Attribute("stepMode"));
                     }
                     slide.Shapes.Items.Add(shape);
                 }
