@@ -161,7 +161,7 @@ namespace PowerPoint
                     new XAttribute("height", Number(shape.Height)),
                     new XAttribute("visible", shape.Visible),
                     new XAttribute("text", shape.TextFrame.TextRange.Text ?? string.Empty),
-                    TimelineControl(shape) == null ? null : new[] { new XAttribute("focusEffect", TimelineControl(shape).GetFocusEffect()), new XAttribute("stepMode", TimelineControl(shape).GetStepMode()) },
+                    TimelineControl(shape) is _DTLMViewPresentation control ? new[] { new XAttribute("focusEffect", control.GetFocusEffect()), new XAttribute("stepMode", control.GetStepMode()) } : null,
                     Enumerable.Range(1, shape.Tags.Count).Select(i => new XElement("tag", new XAttribute("name", shape.Tags.Name(i)), new XAttribute("value", shape.Tags.Value(i))))))))).Save(file);
             pres.Path = Path.GetDirectoryName(Path.GetFullPath(file));
             _out.WriteLine("saved {0}", file);
