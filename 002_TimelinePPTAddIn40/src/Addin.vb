@@ -113,7 +113,7 @@ L0:
         Dim shp
         Dim objSld
         Dim obj
-        For Each objSld In Pres.Application.ActivePresentation.Slides
+        For Each objSld In Pres.Slides
             For Each shp In objSld.Shapes
                 If shp.Type = NetOffice.OfficeApi.Enums.MsoShapeType.msoOLEControlObject Then
                     If shp.OLEFormat.ProgId = ACTIVEX_NAME Then
@@ -184,7 +184,7 @@ L0:
         Dim obj
         Dim szTLMFile As String
         Dim szErrMsg As String
-        For Each sld In Pres.Application.ActivePresentation.Slides
+        For Each sld In Pres.Slides
             For Each shp In sld.Shapes
                 If shp.Type = NetOffice.OfficeApi.Enums.MsoShapeType.msoOLEControlObject Then
                     If shp.OLEFormat.ProgId = ACTIVEX_NAME Then
@@ -267,7 +267,7 @@ L0:
         Dim obj
         Dim shp
         Dim sld
-        For Each sld In pres.Application.ActivePresentation.Slides
+        For Each sld In pres.Slides
             For Each shp In sld.Shapes
                 If shp.Type = NetOffice.OfficeApi.Enums.MsoShapeType.msoOLEControlObject Then
                     If shp.OLEFormat.ProgId = ACTIVEX_NAME Then
@@ -349,9 +349,6 @@ L0:
                             obj.SetParentWnd(hWnd)
                         Else
                             obj.SetFocus(hWnd)
-                            ' Stops at the first broken or missing chart, so later charts on the
-                            ' same slide are not opened.
-                            Exit Sub
                         End If
                     End If
                 End If
@@ -456,7 +453,7 @@ L0:
         ' Define object parameters
         With sld.Shapes(sld.Shapes.Count)
             .Tags.Add(FILENAME, szFilename)
-            .Tags.Add(DRAWOBJECT, PLAYLIST)
+            .Tags.Add(DRAWOBJECT, szType)
             .Tags.Add(BOOKMARKNAME, szTitle)
             .Tags.Add(FOCUSEFFECT, szFocusMode)
             .Tags.Add(STEPMODE, szStepMode)
@@ -502,7 +499,7 @@ L0:
         shp = sld.Shapes(sld.Shapes.Count)
         With shp
             .Tags.Add(FILENAME, szFilename)
-            .Tags.Add(DRAWOBJECT, PLAYLIST)
+            .Tags.Add(DRAWOBJECT, szType)
             .Tags.Add(BOOKMARKNAME, szTitle)
             .Tags.Add(FOCUSEFFECT, szFocusMode)
             .Tags.Add(STEPMODE, szStepMode)
@@ -521,8 +518,8 @@ L0:
     End Function
 
     Private Sub InsertTimeLine(ByVal bIntoCurrentSlide As Boolean)
-        ' Any error skips the remaining steps and inserts without a message and goes to the
-        ' release at L0.
+        ' Any error skips the remaining steps and goes to L0, which shows it and releases the
+        ' dialog and the control.
         On Error GoTo L0
         Dim SelectBkmk As SelectBookmarkDlg
         Dim i
@@ -539,8 +536,8 @@ L0:
 
         szFilename = actx.SelectFileDlg
         If szFilename = String.Empty Then
-            ' An empty name ends here without a message; L0 only releases the dialog and the
-            ' control.
+            ' An empty name ends here without a message; with no error, L0 only releases the
+            ' dialog and the control.
             GoTo L0
         End If
         Dim szErrMsg As String
@@ -548,22 +545,22 @@ L0:
         szErrMsg = actx.ValidateTLMVersion(szFilename)
         If szErrMsg <> String.Empty Then
             MsgBox(szErrMsg, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, TITLE)
-            Exit Sub
+            GoTo L0
         End If
         ' this is a simple sanity check to make sure it is a valid timeline file
         If (actx.TestTLMFile(szFilename) = False) Then
             MsgBox(My.Resources.InvalidTLMPfile, MsgBoxStyle.Exclamation, TITLE)
-            Exit Sub
+            GoTo L0
         End If
         ' this makes sure the file being opened has version 5.6 which is the oldest supported file.
         If actx.GetTLMFileVersion(szFilename) < 354 Then
             MsgBox(My.Resources.InvalidTLMPfileOlder, MsgBoxStyle.Exclamation, TITLE)
-            Exit Sub
+            GoTo L0
         End If
         ' if the file passes all the tests, continue
         If actx.GetNumberBookmarks <= 0 Then
             MsgBox(My.Resources.DontHaveCharts, MsgBoxStyle.Exclamation, TITLE)
-            Exit Sub
+            GoTo L0
         End If
         SelectBkmk = New SelectBookmarkDlg
         If bIntoCurrentSlide Then
@@ -632,7 +629,12 @@ L0:
             Next i
         End If
 L0:
+        If Err.Number <> 0 Then
+            MsgBox(My.Resources.ErrorMsg + Err.Description, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, TITLE)
+        End If
+        If SelectBkmk IsNot Nothing Then SelectBkmk.Dispose()
         SelectBkmk = Nothing
+        If actx IsNot Nothing Then actx.Dispose()
         actx = Nothing
     End Sub
 #Region "Ribbon Callback"
@@ -640,12 +642,15 @@ L0:
         On Error GoTo L0
         Dim installPath As String
         ' With the key or value absent, GetValue returns Nothing. Path.Combine then throws, and
-        ' the handler ends quietly without starting anything.
+        ' the handler shows the error at L0 without starting anything.
         installPath = My.Computer.Registry.GetValue(RegKey, TargetDir, Nothing)
         Dim appPath As String
         appPath = System.IO.Path.Combine(installPath, ExeName)
         System.Diagnostics.Process.Start(appPath)
 L0:
+        If Err.Number <> 0 Then
+            MsgBox(My.Resources.ErrorMsg + Err.Description, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, TITLE)
+        End If
     End Sub
 
     Public Function GetImage(ByVal control As NetOffice.OfficeApi.IRibbonControl) As System.Drawing.Bitmap

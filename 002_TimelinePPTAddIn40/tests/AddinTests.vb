@@ -105,7 +105,7 @@ Public Class AddinTests
     End Sub
 
     <Fact>
-    Public Sub InsertsPlaylistChartsOnNewSlidesAfterCurrent()
+    Public Sub InsertsPlaylistOrChosenChartOnNewSlidesAfterCurrent()
         Dim file As String = CaseFile()
         _host.Execute("new")
 
@@ -119,9 +119,16 @@ Public Class AddinTests
             Assert.False(title.Visible)
             Assert.Equal(expected.Id, chart.Tags.Item("CHARTID"))
             Assert.Equal(file, chart.Tags.Item("FILENAME"))
+            Assert.Equal("PLAYLIST", chart.Tags.Item("DRAWOBJECT"))
             Assert.Equal(960.0F, chart.Width)
             Assert.StartsWith("chart " & expected.Id & " BOOKMARK of '" & file & "'", chart.OLEFormat.Object.ToString())
         Next
+
+        _host.Execute("slide 1")
+        Answering(Sub() _host.Execute("click InsertWestCaseTimelineChart"), ChooseFile(file), InsertChart(1))
+
+        Assert.Equal("Hearing", Pres.Slides(2).Shapes.Title.TextFrame.TextRange.Text)
+        Assert.Equal("BOOKMARK", Pres.Slides(2).Shapes(2).Tags.Item("DRAWOBJECT"))
     End Sub
 
     <Fact>
@@ -143,6 +150,7 @@ Public Class AddinTests
         Assert.Equal(0, Pres.Slides(1).Shapes.Count)
         Dim chart As Shape = Pres.Slides(2).Shapes(1)
         Assert.Equal("2", chart.Tags.Item("CHARTID"))
+        Assert.Equal("BOOKMARK", chart.Tags.Item("DRAWOBJECT"))
         Assert.Equal("Glow", chart.Tags.Item("FOCUSEFFECT"))
         Assert.Equal("Adjust the player width and height from the right hand side", chart.Tags.Item("STEPMODE"))
         Assert.Contains("focus 'Glow' step 'Adjust the player", chart.OLEFormat.Object.ToString())
