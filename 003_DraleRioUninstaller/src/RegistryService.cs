@@ -36,6 +36,12 @@ namespace DraleRio.Uninstaller
         private static List<string> _loadedUsersKeys = new List<string>();
 
         /// <summary>
+        /// Holds each hive, HKU\{sid} or HKU\{sid}_Classes, that was loaded here; RegUnLoadKey
+        /// unloads only these.
+        /// </summary>
+        private static List<string> _loadedHives = new List<string>();
+
+        /// <summary>
         /// Loads HKU/{usersid} hive and HKU/{usersid}_Classes if it's not already loaded.
         /// </summary>
         /// <param name="userSid">User SID.</param>
@@ -73,6 +79,7 @@ namespace DraleRio.Uninstaller
                         if (res == 0)
                         {
                             loaded = true;
+                            _loadedHives.Add(userSid);
                         }
                         else
                         {
@@ -94,6 +101,7 @@ namespace DraleRio.Uninstaller
                         if (res == 0)
                         {
                             loaded = true;
+                            _loadedHives.Add(userSid + "_Classes");
                         }
                         else
                         {
@@ -142,10 +150,10 @@ namespace DraleRio.Uninstaller
         {
             try
             {
-                // Unloads whatever HKU\{sid} hive exists, whether or not this class loaded it.
+                // Unloads the HKU\{sid} hive only if this class loaded it.
                 using (RegistryKey sidKey = Registry.Users.OpenSubKey(userSid))
                 {
-                    if (sidKey != null)
+                    if (sidKey != null && _loadedHives.Remove(userSid))
                     {
                         // The handle is closed before unloading, since an open key inside the hive
                         // would make the unload fail.
@@ -160,7 +168,7 @@ namespace DraleRio.Uninstaller
 
                 using (RegistryKey sidClassesKey = Registry.Users.OpenSubKey(userSid + "_Classes"))
                 {
-                    if (sidClassesKey != null)
+                    if (sidClassesKey != null && _loadedHives.Remove(userSid + "_Classes"))
                     {
                         sidClassesKey.Close();
                         int res = RegUnLoadKey((uint)HKEY.USERS, userSid + "_Classes");
