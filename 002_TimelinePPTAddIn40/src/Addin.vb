@@ -62,7 +62,7 @@ Public Class Addin
         ' Handlers are attached once at startup, and OnDisconnection does not detach them.
         AddHandler Application.GetActiveInstance.PresentationSaveEvent, AddressOf Addin_Application_PresentationSaveEventHandler
         AddHandler Application.GetActiveInstance.SlideShowBeginEvent, AddressOf Addin_Application_SlideShowBeginEventHandler
-        AddHandler Application.GetActiveInstance.PresentationOpenEvent, AddressOf Addin_AddApplication_PresentationOpenEventHandler
+        AddHandler Application.GetActiveInstance.PresentationOpenEvent, AddressOf Addin_Application_PresentationOpenEventHandler
         AddHandler Application.GetActiveInstance.SlideShowEndEvent, AddressOf Addin_Application_SlideShowEndEventHandler
         AddHandler Application.GetActiveInstance.SlideShowNextSlideEvent, AddressOf Addin_Application_SlideShowNextSlideEventHandler
 
@@ -172,7 +172,7 @@ L0:
     End Function
 
     ' Reconnect the charts on file open
-    Sub Addin_AddApplication_PresentationOpenEventHandler(ByVal Pres As PowerPointApi.Presentation)
+    Sub Addin_Application_PresentationOpenEventHandler(ByVal Pres As PowerPointApi.Presentation)
         ' Any COM error ends the scan of the remaining shapes but still falls through to show the
         ' messages gathered so far.
         On Error GoTo L0
@@ -215,7 +215,6 @@ L0:
                             End If
 
                             If FileExists(szTLMFile) Then
-                                szErrMsg = String.Empty
                                 szErrMsg = obj.ValidateTLMVersion(szTLMFile)
                                 If szErrMsg = String.Empty Then
                                     If obj.TestChart(szTLMFile, shp.Tags.Item(CHARTID)) Then
@@ -541,7 +540,6 @@ L0:
             GoTo L0
         End If
         Dim szErrMsg As String
-        szErrMsg = String.Empty
         szErrMsg = actx.ValidateTLMVersion(szFilename)
         If szErrMsg <> String.Empty Then
             MsgBox(szErrMsg, MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, TITLE)
@@ -656,8 +654,7 @@ L0:
     Public Function GetImage(ByVal control As NetOffice.OfficeApi.IRibbonControl) As System.Drawing.Bitmap
 
         ' A new bitmap copy is returned on each call.
-        Dim bez As New System.Drawing.Bitmap(My.Resources.TLM_ICON)
-        Return bez
+        Return New System.Drawing.Bitmap(My.Resources.TLM_ICON)
     End Function
 #End Region
 End Class
