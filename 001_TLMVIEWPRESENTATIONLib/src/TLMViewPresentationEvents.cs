@@ -3,8 +3,8 @@ namespace TLMVIEWPRESENTATIONLib {
     
     
     /// <summary>
-    /// The control's dispatch event interface. Its IID must stay equal to the one that
-    /// _DTLMViewPresentationEvents_EventProvider.Init builds from bytes. No caller handles an
+    /// The control's dispatch event interface, whose connection point
+    /// _DTLMViewPresentationEvents_EventProvider.Init looks up by its IID. No caller handles an
     /// event, so none is declared.
     /// </summary>
     [ComImport()]

@@ -39,29 +39,9 @@ namespace TLMVIEWPRESENTATIONLib {
         /// </summary>
         private void Init() {
             System.Runtime.InteropServices.ComTypes.IConnectionPoint pCP = null;
-            // The IID is built in the Guid(byte[]) layout, in which the first three fields are
-            // stored little-endian. The bytes therefore do not read in the same order as the
-            // string form of the GUID, and the value must match the control's event interface
-            // exactly.
-            System.Guid g = new System.Guid(new byte[] {
-                        230,
-                        194,
-                        163,
-                        234,
-                        69,
-                        145,
-                        37,
-                        77,
-                        160,
-                        16,
-                        49,
-                        251,
-                        189,
-                        43,
-                        137,
-                        221});
+            System.Guid g = typeof(_DTLMViewPresentationEvents).GUID;
             this.m_ConnectionPointContainer.FindConnectionPoint(ref g, out pCP);
-            this.m_ConnectionPoint = ((System.Runtime.InteropServices.ComTypes.IConnectionPoint)(pCP));
+            this.m_ConnectionPoint = pCP;
             this.m_aEventSinkHelpers = new System.Collections.ArrayList();
         }
         
